@@ -210,6 +210,7 @@ Public Class mFrmSK0551
         ' subXml_to_項目Data.
         mstrCommand = Command()
         subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub                  '定義ファイルが読めず閉じたとき
 
         gobjSystm.subシステム_Clear_All()
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
@@ -316,7 +317,7 @@ Public Class mFrmSK0551
             .CntHP.mcntHP_Init()
             'フォームヘッダー情報設定
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
-            .CntHP.mcntHP_NAME(1) = gstrName         'ｼｽﾃﾑ名称
+            .CntHP.mcntHP_NAME(1) = gstrIni名称         'ｼｽﾃﾑ名称
             .CntHP.mcntHP_NAME(2) = gstrVER          'システムバージョン
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
@@ -1510,7 +1511,7 @@ Public Class mFrmSK0551
 
         '書込み処理範囲ゲージ設定
         rowIndex = 0
-        gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gDBTableM.Rows.Count    '書き込み件数
+        gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count    '書き込み件数
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = rowIndex                '書き込み件数
 
         ' Returns True when every row is written, including when there are no rows.
