@@ -1,24 +1,30 @@
 Partial Class mFrmSK0551
+    ''' <summary>True while Shown runs: the whole range screen runs inside it.</summary>
+    Private mblnInShown As Boolean
+    Private mblnCloseAsked As Boolean
+
     ''' <summary>
-    ''' Mono ignores a close request to a disabled form. The host form stays disabled for the user,
-    ''' but closes when the code closes it, as the program's end relies on.
+    ''' Mono ignores a close request to a disabled form, and when the form closes inside the range
+    ''' screen's modal loop, that loop takes the end of the program meant for the main loop. So a
+    ''' close asked for during Shown is done when Shown ends, and the disabled host form closes.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As Message)
-        If m.Msg = &H10 Then Enabled = True              'WM_CLOSE
+        If m.Msg = &H10 Then                            'WM_CLOSE
+            If mblnInShown Then
+                mblnCloseAsked = True
+                Exit Sub
+            End If
+            Enabled = True
+        End If
         MyBase.WndProc(m)
     End Sub
 
-    ''' <summary>
-    ''' The host form closes while the range screen's modal loop still runs (F1), and Mono's outer
-    ''' message loop then never ends: end it here, as closing the host form means.
-    ''' </summary>
     ''' <summary>Mono raises Shown even when Load has closed the form (definition file unreadable).</summary>
     Protected Overrides Sub OnShown(ByVal e As EventArgs)
-        If Not IsDisposed Then MyBase.OnShown(e)
-    End Sub
-
-    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
-        MyBase.OnFormClosed(e)
-        Application.Exit()
+        If IsDisposed Then Exit Sub
+        mblnInShown = True
+        MyBase.OnShown(e)
+        mblnInShown = False
+        If mblnCloseAsked Then Close()
     End Sub
 End Class
