@@ -174,15 +174,20 @@ Public NotInheritable Class App
                  Dim q As New Queue(Of RunStep)(steps)
                  Dim onError As ThreadExceptionEventHandler = Sub(s, e)
                                                                   err = e.Exception
-                                                                  Application.Exit()
+                                                                  Abort()
                                                               End Sub
                  AddHandler Application.ThreadException, onError
                  Try
                      Reset()
                      Dim blnBusy As Boolean = False
+                     Dim datLimit As Date = Now.AddSeconds(60)
                      Dim tmr As New System.Windows.Forms.Timer With {.Interval = 30}
                      AddHandler tmr.Tick,
                          Sub()
+                             If Now > datLimit AndAlso err Is Nothing Then
+                                 err = New TimeoutException("the program hung before the step " & If(q.Count > 0, q.Peek().Name, "end"))
+                                 Abort()
+                             End If
                              If blnBusy OrElse q.Count = 0 OrElse err IsNot Nothing Then Exit Sub
                              blnBusy = True
                              Dim blnReady As Boolean
@@ -192,14 +197,22 @@ Public NotInheritable Class App
                                  blnBusy = False
                              End Try
                              If Not blnReady Then Exit Sub
+                             'the step acts from a timer of its own: an act that opens a dialog blocks its timer, not this one
                              Dim stp As RunStep = q.Dequeue()
-                             If q.Count = 0 Then tmr.Stop()
-                             Try
-                                 stp.Act()
-                             Catch ex As Exception
-                                 err = New Exception("step " & stp.Name & " failed", ex)
-                                 Application.Exit()
-                             End Try
+                             Dim tmrAct As New System.Windows.Forms.Timer With {.Interval = 1}
+                             AddHandler tmrAct.Tick,
+                                 Sub()
+                                     tmrAct.Stop()
+                                     blnBusy = False
+                                     Try
+                                         stp.Act()
+                                     Catch ex As Exception
+                                         err = New Exception("step " & stp.Name & " failed", ex)
+                                         Abort()
+                                     End Try
+                                 End Sub
+                             blnBusy = True
+                             tmrAct.Start()
                          End Sub
                      tmr.Start()
                      mFrmSK0551.Main()
@@ -210,6 +223,13 @@ Public NotInheritable Class App
                  End Try
                  If err IsNot Nothing Then Throw err
              End Sub)
+    End Sub
+
+    ''' <summary>After a failure: closes every window over the host form, so the program ends its own way.</summary>
+    Private Shared Sub Abort()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+            If Not TypeOf f Is mFrmSK0551 Then f.Close()
+        Next
     End Sub
 
     ''' <summary>True while the range screen is shown and no other window is open over it.</summary>
@@ -242,10 +262,10 @@ Public NotInheritable Class App
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {New KeyEventArgs(k)})
     End Sub
 
-    ''' <summary>Moves the focus as a user does, so the box left raises its lost-focus check.</summary>
+    ''' <summary>Enters the box and tabs out of it as a user does, so it raises its lost-focus check.</summary>
     Public Shared Sub Leave(ByVal txt As Control)
         txt.Focus()
-        GetType(Control).GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(txt, {EventArgs.Empty})
+        txt.FindForm().SelectNextControl(txt, True, True, True, True)
     End Sub
 
     ''' <summary>A dialog of that title: its input box gets the text, then OK (or Cancel when text is Nothing).</summary>
