@@ -1,7 +1,7 @@
 -- SK0551 品番割引設定確認表: the tables the program reads (PostgreSQL stands in for the suite's database server).
 CREATE TABLE SYSTM (KAISYA integer PRIMARY KEY, NM text NOT NULL DEFAULT '', ADDR1 text NOT NULL DEFAULT '',
     ADDR2 text NOT NULL DEFAULT '', TEL text NOT NULL DEFAULT '', HAJIME integer NOT NULL DEFAULT 4, SIME integer NOT NULL DEFAULT 31);
--- その他名: settings by MAIN/SUB (999/28 調合, 999/34 数量少数桁, 999/40 商品店舗別, 999/73 EOS)
+-- その他名: settings by MAIN/SUB (999/28 CYOUAI, 999/34 数量少数桁, 999/40 products by store, 999/73 EOS)
 CREATE TABLE SNAME (KAISYA integer, MAIN integer, SUB bigint, NM text NOT NULL DEFAULT '', VALUE1 numeric NOT NULL DEFAULT 0,
     PRIMARY KEY (KAISYA, MAIN, SUB));
 CREATE TABLE TENPO (KAISYA integer, CD integer, NM text NOT NULL, PRIMARY KEY (KAISYA, CD));

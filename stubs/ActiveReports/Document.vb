@@ -3,8 +3,6 @@
 ' PDFsharp, and "printed". The printer is a device: this stand-in's Print writes the pages as PNG
 ' files into a folder named after the printer, inside the spool folder that the environment
 ' variable AR_SPOOL names (default: the temp folder).
-Imports System.Drawing.Imaging
-Imports System.IO
 
 Namespace DataDynamics.ActiveReports.Document
 

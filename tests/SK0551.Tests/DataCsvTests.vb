@@ -1,5 +1,3 @@
-Imports Npgsql
-
 ''' <summary>The data behind every output (Frm特別集計 type 551 and the chain-wide expansion) and F8 ＣＳＶ.</summary>
 Public Class DataCsvTests
 

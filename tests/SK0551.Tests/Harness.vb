@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
-Imports Npgsql
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>A throw-away database loaded with the shipped schema, for one test.</summary>

@@ -1,6 +1,3 @@
-Imports Npgsql
-Imports DataDynamics.ActiveReports.Document
-
 ''' <summary>F5 表示, F6 即印字, F7 ＰＤＦ, and RptSK0551_Out's own branches.</summary>
 Public Class ReportTests
 
