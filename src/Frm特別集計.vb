@@ -49,7 +49,7 @@ Public Class Frm特別集計
                 gintSyohnTenpoLock, gintIni会社, gintInTenpo_F, gintInTenpo_T, gintInCd_F, gintInCd_T,
                 gstrInHINBAN_F, gstrInHINBAN_T, gintInDate_F, gintInDate_T)
         End If
-        Close()
+        DialogResult = DialogResult.OK
     End Sub
 End Class
 
