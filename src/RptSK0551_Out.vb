@@ -409,7 +409,7 @@ Public Class RptSK0551_Out
                             End If
                             dtbTitle.Rows.Add(Dr)
                         End If
-                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 10 Then
+                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 11 Then
                             intJ = intJ + 1
                             Dr = dtbTitle.NewRow
                             Dr("POSY") = .gudt項目Data(i).mintPosY

@@ -691,7 +691,7 @@ Public Class mFrmSK0551
 
         Else
             strData = Split(mXml画面定義.Xml年月日５, ",")
-            sub各項目定義変換処理(strData, 23)
+            sub各項目定義変換処理(strData, 24)
         End If
 
         ' A field missing from the file deserializes as Nothing. Comparing with vbNullString
@@ -707,7 +707,7 @@ Public Class mFrmSK0551
 
         Else
             strData = Split(mXml画面定義.Xmlテンダー, ",")
-            sub各項目定義変換処理(strData, 23)
+            sub各項目定義変換処理(strData, 25)
         End If
 
 
@@ -1764,7 +1764,7 @@ Public Class mFrmSK0551
 
             End If
 
-            If gudt項目Data(1).mintFlag = 0 Then
+            If gudt項目Data(3).mintFlag = 0 Then
                 .gintInDate_F = 0
                 .gintInDate_T = 99999999
             Else
@@ -1786,7 +1786,7 @@ Public Class mFrmSK0551
                 .gintInCd_T = 99999999
             Else
                 .gintInCd_F = CInt(gFrmプリント範囲.txtレポートFrom.Text)
-                If gudt項目Data(3).mintToTxtFlag = 1 Then
+                If gudt項目Data(14).mintToTxtFlag = 1 Then
                     .gintInCd_T = CInt(gFrmプリント範囲.txtレポートTo.Text)
                 Else
                     .gintInCd_T = CInt(gFrmプリント範囲.txtレポートFrom.Text)

@@ -51,6 +51,9 @@ Public Class ReportTests
         End Using
     End Sub
 
+    ''' <summary>The store item's flag for Report (0: hidden, 11: free selection).</summary>
+    Private Shared mintStoreFlag As Integer
+
     ''' <summary>Runs RptSK0551_Out on these rows (TENPO, CD, TYPE, WARITU, JAN) as the print form does; the texts of each page.</summary>
     Private Shared Function Report(ByVal db As TestDb, ByVal ParamArray rows()() As Object) As List(Of String())
         Dim pages As New List(Of String())
@@ -62,6 +65,7 @@ Public Class ReportTests
                          gobjCommDB = New ClsCommDB
                          gcntFP = New CntFP
                          gFrmプリント範囲 = New Frmプリント範囲 With {.gudt項目Data = New 項目Data(27) {}}
+                         gFrmプリント範囲.gudt項目Data(1) = New 項目Data With {.mintFlag = mintStoreFlag, .mstrName = "店舗*:"}
                          gudtラジオボックス項目Data = New ボックス項目Data(3) {}
                          gudt帳票ヘッダー項目Data = New 帳票ヘッダー項目Data(4) {}
                          gdtbMain = New DataTable
@@ -85,7 +89,7 @@ Public Class ReportTests
     End Function
 
     <Fact>
-    Public Sub Report_StoreBreakPutsEachStoreOnItsPageWithItsNameInTheHeader_AndTotalPageShowsTheCount()
+    Public Sub Report_StoreBreakPutsEachStoreOnItsPageWithItsNameInTheHeader_AndTotalPageShowsTheCount_AndAFreeStoreSelectionIsNamed()
         Using db As New TestDb
             db.Sample()
             gintIniTotalPage = 0
@@ -104,6 +108,10 @@ Public Class ReportTests
             pages = Report(db, {1, 1, 0, 15, 0}, {2, 2, 0, 15, 0})
             Assert.Single(pages)
             Assert.Contains("支店", pages(0))                   'the store line of the second store
+            mintStoreFlag = 11
+            pages = Report(db, {1, 1, 0, 15, 0})
+            mintStoreFlag = 0
+            Assert.Contains("自由選択", pages(0))
         End Using
     End Sub
 
