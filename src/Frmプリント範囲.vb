@@ -140,13 +140,14 @@ Public Class Frmプリント範囲
                     mtxtTo(intI).SetBounds(.mintPosX + intW + 30, .mintPosY, intW, 22)
                     mtxtFrom(intI).NnsMaxByte = .mintNnsMaxByte
                     mtxtTo(intI).NnsMaxByte = .mintNnsMaxByte
-                    If intI = 16 Then
-                        mtxtFrom(intI).Text = .mstrInitFrom
-                        mtxtTo(intI).Text = .mstrInitTo
-                    Else
-                        mtxtFrom(intI).Text = CStr(.mlngInitFrom)
-                        mtxtTo(intI).Text = CStr(.mlngInitTo)
-                    End If
+                End If
+                '表示しない項目にも初期値（呼出し元は Flag が 0 でない項目の値を読む）
+                If intI = 16 Then
+                    mtxtFrom(intI).Text = .mstrInitFrom
+                    mtxtTo(intI).Text = .mstrInitTo
+                Else
+                    mtxtFrom(intI).Text = CStr(.mlngInitFrom)
+                    mtxtTo(intI).Text = CStr(.mlngInitTo)
                 End If
             End With
         Next

@@ -51,6 +51,21 @@ Public Class ReportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub F5_WithAFreeSelectionStoreItem_FetchesTheItemsInitialStores()
+        Using db As New TestDb
+            db.Sample()
+            App.Settings(db)
+            App.Run(App.Key(Keys.F1))                          'writes the default definition file
+            File.WriteAllText(App.DefFile, File.ReadAllText(App.DefFile, App.SJIS).Replace("Dummy,店舗*:         ,0001", "Dummy,店舗*:         ,0011"), App.SJIS)
+            App.Run(App.Screen(Sub(f)
+                                   f.txt日付From.Text = "2026/12/15"
+                                   f.txt日付To.Text = "2026/12/15"
+                               End Sub), App.Key(Keys.F5),
+                    App.Preview(Sub(f) Assert.Equal({99999, 99999}, {gFrm特別集計.gintInTenpo_F, gFrm特別集計.gintInTenpo_T})), App.Key(Keys.F1))
+        End Using
+    End Sub
+
     ''' <summary>The store item's flag for Report (0: hidden, 11: free selection).</summary>
     Private Shared mintStoreFlag As Integer
 
