@@ -1860,8 +1860,8 @@ Public Class mFrmSK0551
 
 
         Dim inti As Integer
-        Dim Int1 As Integer
-        Dim int2 As Integer
+        Dim intMakerPre As Integer
+        Dim intMaker As Integer
         Dim lngPre As Long
         Dim lng As Long
         Dim dtb As DataTable
@@ -1906,7 +1906,7 @@ Public Class mFrmSK0551
 
         lngPre = 0
         strPre = ""
-        Int1 = 0
+        intMakerPre = 0
         For inti = 0 To gdtbMain.Rows.Count - 1
             dr = gdtbMain.Rows(inti)
 
@@ -1915,7 +1915,7 @@ Public Class mFrmSK0551
             ' below 1000000.
             lng = (CLng(dr.Item("TENPO")) * 1000000) + CLng(dr.Item("CD"))
             str = CStr(dr.Item("HINBAN"))
-            int2 = CInt(dr.Item("MAKER"))
+            intMaker = CInt(dr.Item("MAKER"))
 
             ' TYPE marks each row's place in the sorted list. 0 is the first row of a store and
             ' code group, 1 is a new maker or 品番 within that group, and 2 is a further item under
@@ -1924,7 +1924,7 @@ Public Class mFrmSK0551
             ' a first row whose store and code key is also 0 is not given TYPE 0.
             If lngPre <> lng Then
                 dr.Item("TYPE") = 0
-            ElseIf (int2 <> Int1) Or (str <> strPre) Then
+            ElseIf (intMaker <> intMakerPre) Or (str <> strPre) Then
                 dr.Item("TYPE") = 1
             Else
                 dr.Item("TYPE") = 2
@@ -1932,7 +1932,7 @@ Public Class mFrmSK0551
 
             lngPre = lng
             strPre = str
-            Int1 = int2
+            intMakerPre = intMaker
         Next
 
         ' When the second option of radio group 1 is chosen, TYPE 2 rows are dropped, which leaves
