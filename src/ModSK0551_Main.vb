@@ -120,7 +120,7 @@ Public Module ModSK0551_Main
     End Structure
 
     Public Structure CommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     Public gudt項目Data(27) As 項目Data

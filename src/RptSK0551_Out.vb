@@ -15,7 +15,7 @@ Public Class RptSK0551_Out
     ''' filled by then. Rows added later are not printed, and rows removed later make
     ''' gdtbMain.Rows(mintI) fail.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbMain.Rows.Count
+    Private mintDetailMax As Integer = gdtbMain.Rows.Count
     ''' <summary>
     ''' Zero-based cursor into gdtbMain. It is never reset in this class, so each print run needs a
     ''' new instance; a second run on the same one reaches EOF at once.
@@ -103,7 +103,7 @@ Public Class RptSK0551_Out
         Me.Fields("TITLE").Value = gHeaderTitle
 
         ' Progress starts at 0 of the row count, and FetchData advances it after each row.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
         gcntFP.mcntFPintPbar(1) = mintI
         gcntFP.cntsubFP_Disp(6)
 
@@ -127,7 +127,7 @@ Public Class RptSK0551_Out
 
         ' Moving past the last row ends the report. With an empty gdtbMain the first call already
         ' sets EOF, so no detail rows print.
-        If mintI > (mintDitailMax - 1) Then
+        If mintI > (mintDetailMax - 1) Then
             eArgs.EOF = True
         Else
             ROW = gdtbMain.Rows(mintI)
@@ -245,7 +245,7 @@ Public Class RptSK0551_Out
         strsort = " POSY "
 
         '  タイトル取得 START
-        subdtbTilet_New_Set(dtbTitle)
+        subdtbTitle_New_Set(dtbTitle)
         ' This starts at -1 and Sub検索条件格納 adds one per row, so afterwards it is the last row
         ' index. Three rows give 2; no rows give -1, and Sub検索条件設定 then prints nothing.
         intMax = -1
@@ -357,7 +357,7 @@ Public Class RptSK0551_Out
             Me.lblH12.Text = .mstrHeaderNm12
         End With
     End Sub
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         ' Clear removes rows only. Columns.Add throws on a duplicate name, so this must receive a
         ' table that does not yet have these columns.

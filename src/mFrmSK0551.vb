@@ -454,10 +454,10 @@ Public Class mFrmSK0551
 
     Private Sub subCommand_処理()
         '///   //処理タイプ   コマンド送信後の処理   Add  06/10/20   ///
-        If (gudtCommandData(1).mstrConnand = "") Then
+        If (gudtCommandData(1).mstrCommand = "") Then
             gint処理タイプ = 0
         Else
-            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrConnand))
+            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrCommand))
         End If
     End Sub
 
@@ -933,15 +933,15 @@ Public Class mFrmSK0551
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0              '項目 gudtCommandData()
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1              '項目 gudtCommandData()
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2              '項目 gudtCommandData()
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3              '項目 gudtCommandData()
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4              '項目 gudtCommandData()
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next intI
     End Sub
