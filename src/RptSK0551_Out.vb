@@ -9,7 +9,7 @@ Imports DataDynamics.ActiveReports.Document
 Public Class RptSK0551_Out
     Inherits DataDynamics.ActiveReports.ActiveReport
 
-    Private i As Integer = 1
+    Private mintDetailCnt As Integer = 1
     ''' <summary>
     ''' This is read once when the report is constructed, before DataInitialize, so gdtbMain must be
     ''' filled by then. Rows added later are not printed, and rows removed later make
@@ -92,7 +92,7 @@ Public Class RptSK0551_Out
         Me.Fields.Add("WAKIN")
 
         ' Reset here so the first detail row is white; see Detail_Format.
-        i = 0
+        mintDetailCnt = 0
         Me.Fields("PGMID").Value = gstrPGMID
         Me.Fields("VER").Value = gstrVER
         Me.Fields("SEQ").Value = Format(gobjCommDB.mintPrintSEQ_999, "#######0")
@@ -221,12 +221,12 @@ Public Class RptSK0551_Out
         End Select
         ' Shading alternates on a counter that DataInitialize resets to 0, so the first row is
         ' white and the next WhiteSmoke. The counter is not reset per store.
-        If i Mod 2 = 0 Then
+        If mintDetailCnt Mod 2 = 0 Then
             Me.Detail.BackColor = System.Drawing.Color.White
         Else
             Me.Detail.BackColor = System.Drawing.Color.WhiteSmoke
         End If
-        i = i + 1
+        mintDetailCnt = mintDetailCnt + 1
     End Sub
 #Region "検索条件設定処理(New)"
 
