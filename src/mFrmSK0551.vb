@@ -1609,10 +1609,10 @@ Public Class mFrmSK0551
             Select Case e
                 ' 17 opens the settings dialog, then redraws the function keys.
                 Case 17
-                    Dim frmSearchFrom2 As New FrmSK0551_設定
+                    Dim frm設定 As New FrmSK0551_設定
 
-                    frmSearchFrom2.ShowDialog()
-                    frmSearchFrom2 = Nothing
+                    frm設定.ShowDialog()
+                    frm設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
                 ' Copies the operator back before closing, so the value saved at FormClosed
@@ -1670,8 +1670,8 @@ Public Class mFrmSK0551
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
                             ' The report form opens only when the file dialog returns status 0.
-                            ' Any other status leaves the message set by subPDFFile_Out.
-                            intRet = subPDFFile_Out()
+                            ' Any other status leaves the message set by fncPDFFile_Out.
+                            intRet = fncPDFFile_Out()
                             If intRet = 0 Then
                                 gintPrintType = 3
 
@@ -1809,7 +1809,7 @@ Public Class mFrmSK0551
         End With
     End Sub
 
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim strFileName As String
         Dim intRet As Integer
 
