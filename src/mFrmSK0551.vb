@@ -1355,7 +1355,6 @@ Public Class mFrmSK0551
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub subＣＳＶ書出処理()
-        Dim strFileName As String
         Dim intRet As Integer
         With gobjCommDB
             If .FncGET_MSG(26, 26) Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1      'CSV書込み画面を表示します
@@ -1375,7 +1374,6 @@ Public Class mFrmSK0551
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 
         gobjCommDB.pfcCSV_Write_Main()                                                  'ダイヤログフォーム呼び出し及びパス変更
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intRet = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 means a file was chosen. 1 and 2 show messages 21 and 22, and any other value
@@ -1505,14 +1503,12 @@ Public Class mFrmSK0551
     '--------------------------------------------------------------------------------
     Private Function fncCSV_Write_Item() As Boolean
         Dim intI As Integer                     'DataTable_Index
-        Dim rowIndex As Integer                 'DataTableの行数
         Dim dr As DataRow
         Dim strData As String
 
         '書込み処理範囲ゲージ設定
-        rowIndex = 0
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count    '書き込み件数
-        gFrmプリント範囲.CntFP.mcntFPintPbar(1) = rowIndex                '書き込み件数
+        gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 0                       '書き込み件数
 
         ' Returns True when every row is written, including when there are no rows.
         fncCSV_Write_Item = True                    'ある時
@@ -1810,7 +1806,6 @@ Public Class mFrmSK0551
     End Sub
 
     Private Function fncPDFFile_Out() As Integer
-        Dim strFileName As String
         Dim intRet As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"      'ファイル選択ダイヤログ＆カレントディレクトリ変更フォーム
@@ -1823,7 +1818,6 @@ Public Class mFrmSK0551
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
         gobjCommDB.pfcCSV_Write_Main()                                                  'ダイヤログフォーム呼び出し及びパス変更
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intRet = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 shows message 29. 1 shows 22, 2 shows 23, and any other value shows 20. The
