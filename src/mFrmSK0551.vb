@@ -1019,7 +1019,7 @@ Public Class mFrmSK0551
         dr.Item("HINBAN") = CStr(Row.Item("HINBAN"))      '品番
         dr.Item("HINBANNM") = CStr(Row.Item("HINBANNM"))      '品番
         dr.Item("NM") = CStr(Row.Item("NM"))      '名称
-        dr.Item("STRDATE") = CStr(Row.Item("STRDATE"))
+        dr.Item("STRDATE") = CInt(Row.Item("STRDATE"))
         dr.Item("ENDDATE") = CInt(Row.Item("ENDDATE"))
         dr.Item("WARITU") = CInt(Row.Item("WARITU"))
 
@@ -1055,7 +1055,7 @@ Public Class mFrmSK0551
                     dr.Item("HINBAN") = CStr(Row.Item("HINBAN"))      '品番
                     dr.Item("HINBANNM") = CStr(Row.Item("HINBANNM"))      '品番
                     dr.Item("NM") = CStr(Row.Item("NM"))      '名称
-                    dr.Item("STRDATE") = CStr(Row.Item("STRDATE"))
+                    dr.Item("STRDATE") = CInt(Row.Item("STRDATE"))
                     dr.Item("ENDDATE") = CInt(Row.Item("ENDDATE"))
                     dr.Item("WARITU") = CInt(Row.Item("WARITU"))
 
@@ -1074,7 +1074,7 @@ Public Class mFrmSK0551
                         dr.Item("HINBAN") = CStr(Row.Item("HINBAN"))      '品番
                         dr.Item("HINBANNM") = CStr(Row.Item("HINBANNM"))      '品番
                         dr.Item("NM") = CStr(Row.Item("NM"))      '名称
-                        dr.Item("STRDATE") = CStr(Row.Item("STRDATE"))
+                        dr.Item("STRDATE") = CInt(Row.Item("STRDATE"))
                         dr.Item("ENDDATE") = CInt(Row.Item("ENDDATE"))
                         dr.Item("WARITU") = CInt(Row.Item("WARITU"))
 
@@ -1096,7 +1096,7 @@ Public Class mFrmSK0551
                 dr.Item("HINBAN") = CStr(Row.Item("HINBAN"))      '品番
                 dr.Item("HINBANNM") = CStr(Row.Item("HINBANNM"))      '品番
                 dr.Item("NM") = CStr(Row.Item("NM"))      '名称
-                dr.Item("STRDATE") = CStr(Row.Item("STRDATE"))
+                dr.Item("STRDATE") = CInt(Row.Item("STRDATE"))
                 dr.Item("ENDDATE") = CInt(Row.Item("ENDDATE"))
                 dr.Item("WARITU") = CInt(Row.Item("WARITU"))
 
